@@ -171,7 +171,7 @@ Public Class Focuser
             If (CodeModule.TempAvailable) Then
                 Temperature = CodeModule.TempVal
             Else
-                Throw New ASCOM.PropertyNotImplementedException("Temperature", True)
+                Throw New ASCOM.PropertyNotImplementedException("Temperature", False)
             End If
 
         End Get
