@@ -29,7 +29,7 @@ Public Class FocuserTests
     <Fact>
     Public Sub LinkConnectsOnThePortFromTheSettingsFile()
         Using device As New Device(Port, "20")
-            Assert.True(device.Connect(Port).Link)
+            Assert.True(device.Connect().Link)
             Assert.True(device.Printed("device got ??"))
         End Using
     End Sub
@@ -37,7 +37,7 @@ Public Class FocuserTests
     <Fact>
     Public Sub ReadsTheDevicesValues()
         Using device As New Device(Port, "20")
-            Dim driver As IFocuser = device.Connect(Port)
+            Dim driver As IFocuser = device.Connect()
             Assert.Equal(5000, driver.Position)
             Assert.Equal(10000, driver.MaxStep)
             Assert.Equal(1000, driver.MaxIncrement)
@@ -49,7 +49,7 @@ Public Class FocuserTests
     <Fact>
     Public Sub MoveSendsTheDistanceInOrOut()
         Using device As New Device(Port, "20")
-            Dim driver As IFocuser = device.Connect(Port)
+            Dim driver As IFocuser = device.Connect()
             driver.Move(4200)
             Assert.Equal(4200, driver.Position)
             Assert.True(device.Printed("device got CI800"))
@@ -62,7 +62,7 @@ Public Class FocuserTests
     <Fact>
     Public Sub MoveClampsTheTargetToZeroAndMaxStep()
         Using device As New Device(Port, "20")
-            Dim driver As IFocuser = device.Connect(Port)
+            Dim driver As IFocuser = device.Connect()
             driver.Move(12000)
             Assert.Equal(10000, driver.Position)
             driver.Move(-5)
@@ -73,7 +73,7 @@ Public Class FocuserTests
     <Fact>
     Public Sub IsMovingIsFalseOnceTheMoveHasEnded()
         Using device As New Device(Port, "20")
-            Dim driver As IFocuser = device.Connect(Port)
+            Dim driver As IFocuser = device.Connect()
             driver.Move(4200)
             Assert.False(driver.IsMoving)
             Assert.False(CodeModule.MyFocuserIsMoving)
@@ -83,7 +83,7 @@ Public Class FocuserTests
     <Fact>
     Public Sub HaltSendsCHWhileAMoveIsFlagged()
         Using device As New Device(Port, "20")
-            Dim driver As IFocuser = device.Connect(Port)
+            Dim driver As IFocuser = device.Connect()
             driver.Move(4200)
             driver.Halt()
             Assert.True(device.Printed("device got CH"))
@@ -95,14 +95,14 @@ Public Class FocuserTests
     <InlineData("-25.5", -25.5)>
     Public Sub TemperatureDecodesHalfDegreesAndNegatives(ByVal sent As String, ByVal expected As Double)
         Using device As New Device(Port, sent)
-            Assert.Equal(expected, device.Connect(Port).Temperature)
+            Assert.Equal(expected, device.Connect().Temperature)
         End Using
     End Sub
 
     <Fact>
     Public Sub TemperatureIsNotImplementedWithoutASensor()
         Using device As New Device(Port, "N/A")
-            Dim driver As IFocuser = device.Connect(Port)
+            Dim driver As IFocuser = device.Connect()
             Assert.Throws(Of PropertyNotImplementedException)(Function() driver.Temperature)
         End Using
     End Sub
@@ -133,7 +133,7 @@ Public Class FocuserTests
     Public Sub SetupDialogShowsThePortAndValuesAndOkSavesThePort()
         Dim shown As String() = Nothing
         Using device As New Device(Port, "20")
-            Dim driver As IFocuser = device.Connect(Port)
+            Dim driver As IFocuser = device.Connect()
             OnceOpen(Function(f) TypeOf f Is SetupDialogForm,
                      Sub(f)
                          Dim dialog As SetupDialogForm = f

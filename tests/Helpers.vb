@@ -8,8 +8,10 @@ Friend Class Device
 
     Private ReadOnly m_process As Process
     Private ReadOnly m_lines As New List(Of String)
+    Private ReadOnly m_port As Integer
 
     Public Sub New(ByVal port As Integer, ByVal temperature As String)
+        m_port = port
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FocuserDevice.exe")
         Dim info As New ProcessStartInfo("mono", """" & exe & """ " & port & " " & temperature)
         info.UseShellExecute = False
@@ -40,8 +42,8 @@ Friend Class Device
     End Function
 
     ''' <summary>Points the settings file at this device and links a new driver to it, as a client does.</summary>
-    Public Function Connect(ByVal port As Integer) As IFocuser
-        SettingsFile.LayDown(SettingsFile.Folder, port)
+    Public Function Connect() As IFocuser
+        SettingsFile.LayDown(SettingsFile.Folder, m_port)
         CodeModule.m_serial.Connected = False
         CodeModule.MyFocuserIsConnected = False
         Dim driver As IFocuser = CreateObject("ASCOM.EltaFen.Focuser")
