@@ -59,7 +59,7 @@ Module Client
                 driver.SetupDialog()
                 Return "setup closed"
         End Select
-        Return "commands: register, unregister, link [true], position, maxstep, maxincrement, stepsize, absolute, move N, ismoving, halt, temperature, tempcomp [true|false], tempcompavailable, setup"
+        Return "commands: register, unregister, link [true|false], position, maxstep, maxincrement, stepsize, absolute, move N, ismoving, halt, temperature, tempcomp [true|false], tempcompavailable, setup"
     End Function
 
 End Module

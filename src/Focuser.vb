@@ -96,8 +96,11 @@ Public Class Focuser
             Link = CodeModule.MyFocuserIsConnected
         End Get
         Set(ByVal Value As Boolean)
-            ' Value is not read; any assignment connects when not yet linked.
-            If (MyFocuserIsConnected = False) Then
+            ' True connects when not yet linked; False closes the port and unlinks.
+            If (Value = False) Then
+                CodeModule.m_serial.Connected = False
+                MyFocuserIsConnected = False
+            ElseIf (MyFocuserIsConnected = False) Then
                 CodeModule.ConnectFocuser()
             End If
         End Set

@@ -27,7 +27,10 @@ Public Class SetupDialogForm
         CodeModule.MaxInc = Convert.ToInt32(MaxIncTxt.Text)
         CodeModule.StepVal = Convert.ToInt32(StepSizeTxt.Text)
 
-        CommonModule.ComStr = Str(Combo_COMPORT.SelectedItem)
+        ' With no port selected, the stored port is kept.
+        If (Combo_COMPORT.SelectedItem IsNot Nothing) Then
+            CommonModule.ComStr = Str(Combo_COMPORT.SelectedItem)
+        End If
         ' Runs only after all three values and the port are set, so the file gets them together.
         CommonModule.WriteFile()
         Me.Close() 'no end in dotnet

@@ -27,10 +27,17 @@ Public Class FocuserTests
     End Sub
 
     <Fact>
-    Public Sub LinkConnectsOnThePortFromTheSettingsFile()
+    Public Sub LinkConnectsOnThePortFromTheSettingsFileAndFalseDisconnects()
         Using device As New Device(Port, "20")
-            Assert.True(device.Connect().Link)
+            Dim driver As IFocuser = device.Connect()
+            Assert.True(driver.Link)
             Assert.True(device.Printed("device got ??"))
+            driver.Link = False
+            driver.Link = False
+            Assert.False(driver.Link)
+            Assert.False(CodeModule.m_serial.Connected)
+            driver.Link = True
+            Assert.True(driver.Link)
         End Using
     End Sub
 
@@ -158,6 +165,24 @@ Public Class FocuserTests
                  End Sub)
         CType(CreateObject("ASCOM.EltaFen.Focuser"), IFocuser).SetupDialog()
         Assert.Equal(CStr(Port), SettingsFile.Port(Folder))
+    End Sub
+
+    <Fact>
+    Public Sub SetupDialogOkWithNoPortSelectedKeepsTheStoredPort()
+        Dim failure As Exception = Nothing
+        SettingsFile.LayDown(Folder, 0)
+        OnceOpen(Function(f) TypeOf f Is SetupDialogForm,
+                 Sub(f)
+                     Try
+                         CType(f, SetupDialogForm).OK_Button.PerformClick()
+                     Catch ex As Exception
+                         failure = ex
+                         f.Close()
+                     End Try
+                 End Sub)
+        CType(CreateObject("ASCOM.EltaFen.Focuser"), IFocuser).SetupDialog()
+        Assert.Null(failure)
+        Assert.Equal("0", SettingsFile.Port(Folder))
     End Sub
 
     <Fact>
