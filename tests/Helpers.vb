@@ -41,12 +41,11 @@ Friend Class Device
         Return False
     End Function
 
-    ''' <summary>Points the settings file at this device and links a new driver to it, as a client does.</summary>
+    ''' <summary>Points the settings file at this device, drops the link that every driver shares, and links a new driver to it.</summary>
     Public Function Connect() As IFocuser
         SettingsFile.LayDown(SettingsFile.Folder, m_port)
-        CodeModule.m_serial.Connected = False
-        CodeModule.MyFocuserIsConnected = False
         Dim driver As IFocuser = CreateObject("ASCOM.EltaFen.Focuser")
+        driver.Link = False
         driver.Link = True
         Return driver
     End Function
