@@ -30,9 +30,6 @@ Module CodeModule
 
     Public Moving As Boolean
 
-    Private onjStreamReader As StreamReader
-    Private strLine As String
-
     ''' <summary>
     ''' The device takes relative moves, so the target is turned into a distance from a freshly read
     ''' position, e.g. at 5000 a target of 4200 sends CI800. A relative-only focuser ignores the
